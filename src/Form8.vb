@@ -12,7 +12,7 @@ Public Class Form8
             Form1.Browsa.Height = 650
             Form1.Refresh()
 
-            US.US2EFB()
+            Form1.DLUS.US2EFB()
 
         End If
 

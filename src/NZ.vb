@@ -299,7 +299,7 @@ Public Class NZ
                 Form1.NZAIPAirportList(ListIndex, 0) = Form1.AIPID
 
                 ' if the name ends in a space
-                If Right(Form1.AIPAirportName, 1) = " " Then
+                If Microsoft.VisualBasic.Right(Form1.AIPAirportName, 1) = " " Then
                     AIPChartType = "I"
                     Form1.AIPAirportName = Trim(Form1.AIPAirportName)
                 Else
