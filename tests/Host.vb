@@ -1,0 +1,32 @@
+Imports System.Reflection
+Imports Microsoft.Win32
+Imports WindowsApplication1
+
+''' <summary>
+''' Test helper: what the host program does before it starts this one. Install gives each run a
+''' storage root of its own in the registry; Start loads the main window with the arguments given.
+''' </summary>
+Public Module Host
+    Public Root As String
+
+    Public Sub Install()
+        Root = Path.Combine(Path.GetTempPath(), "efbtest-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Efb())
+        Directory.CreateDirectory(Root & "PocketFMS/FlightPlans")
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PocketFMS", "PocketFMSUserStorageRoot", Root)
+    End Sub
+
+    Public Function Start(ByVal ParamArray args() As String) As Form1
+        Dim app = WindowsApplication1.My.MyProject.Application
+        GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(args))
+        Dim main = WindowsApplication1.My.MyProject.Forms.Form1
+        main.Show()
+        Return main
+    End Function
+
+    ''' <summary>The EFB-Documents folder, or a path under it.</summary>
+    Public Function Efb(Optional ByVal folder As String = "") As String
+        Return Root & "PocketFMS/EFB-Documents/" & folder
+    End Function
+End Module
