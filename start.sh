@@ -1,7 +1,18 @@
 #!/usr/bin/env bash
 # Starts the EFB Document Manager under Mono, as the host program does: with no arguments, or
-# with the airport's ID [NAME [FIR [URL...]]].
+# with the airport's ID [NAME [FIR [URL...]]]. The host program's install and the outside web
+# servers are stand-ins (stubs/): the storage root is run/ beside this script, and the program
+# reaches the web through the stand-in server on 127.0.0.1.
 set -e
 cd "$(dirname "$0")"
-dotnet build src/WindowsApplication1.vbproj -v q -nologo >/dev/null
-MONO_IOMAP=all exec mono src/bin/Debug/net48/WindowsApplication1.exe "$@"
+for project in src/WindowsApplication1.vbproj stubs/Server/Server.vbproj; do
+  dotnet build "$project" -v q -nologo
+done
+mkdir -p run
+mono stubs/Server/bin/Debug/net48/Server.exe install "$PWD/run/"
+port=${EFB_STUB_PORT:-8931}
+mono stubs/Server/bin/Debug/net48/Server.exe "$port" &
+server=$!
+trap 'kill $server' EXIT
+export http_proxy=http://127.0.0.1:$port MONO_IOMAP=all
+mono src/bin/Debug/net48/WindowsApplication1.exe "$@"

@@ -62,7 +62,6 @@ Partial Class US
         '
         'Button2
         '
-        Me.Button2.Enabled = False
         Me.Button2.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Button2.Location = New System.Drawing.Point(42, 91)
         Me.Button2.Name = "Button2"
@@ -70,7 +69,6 @@ Partial Class US
         Me.Button2.TabIndex = 6
         Me.Button2.Text = "FAA Airport/Facility Directory PDF"
         Me.Button2.UseVisualStyleBackColor = True
-        Me.Button2.Visible = False
         '
         'US
         '

@@ -81,7 +81,12 @@ Public Class Dialogs
         End If
         Dim reply = If(Answers.Count > 0, Answers.Dequeue(), Nothing)
         top.BeginInvoke(New Action(Sub()
-                                       Act(top, reply)
+                                       Try
+                                           Act(top, reply)
+                                       Catch ex As Exception
+                                           Failure = If(Failure, ex)
+                                           top.Close()
+                                       End Try
                                        Busy.Remove(top)
                                    End Sub))
     End Sub

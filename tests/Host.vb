@@ -9,11 +9,13 @@ Imports WindowsApplication1
 Public Module Host
     Public Root As String
 
-    Public Sub Install()
+    Public Sub Install(Optional ByVal password As String = "logbook")
         Root = Path.Combine(Path.GetTempPath(), "efbtest-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Efb())
         Directory.CreateDirectory(Root & "PocketFMS/FlightPlans")
         Registry.SetValue("HKEY_CURRENT_USER\Software\PocketFMS", "PocketFMSUserStorageRoot", Root)
+        Registry.SetValue("HKEY_CURRENT_USER\Software\WAD\PocketFMS\AUSWXSettings", "ASAUsername", "pilot")
+        Registry.SetValue("HKEY_CURRENT_USER\Software\WAD\PocketFMS\AUSWXSettings", "ASAPassword", password)
     End Sub
 
     Public Function Start(ByVal ParamArray args() As String) As Form1
