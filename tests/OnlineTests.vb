@@ -11,7 +11,7 @@ Public Class OnlineTests
                End Sub
     End Function
 
-    Shared Function Index() As String
+    Public Shared Function Index() As String
         Return Host.Root & "PocketFMS/ExternalAppStorage/EFBManager/"
     End Function
 
