@@ -340,7 +340,7 @@ Public Class CA
                 Process.Start(CommandStr)
             Next
         Catch ex As Exception
-            MsgBox("Unable to open " + Form1.AirportID + " Web page" + vbCr + "(" & Form1.AirportWeb(count) & ")", , "EFB Document Manager")
+            MsgBox("Unable to open " + Form1.AirportID + " Web page" + vbCr + "(" & CommandStr.Trim(Chr(34)) & ")", , "EFB Document Manager")
             Exit Sub
 
         End Try

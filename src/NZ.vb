@@ -435,7 +435,7 @@ Public Class NZ
                 System.Diagnostics.Process.Start(CommandStr)
             Next
         Catch ex As Exception
-            MsgBox("Unable to open " & Form1.AirportID & " Web page" & Chr(13) & "(" & Form1.AirportWeb(count) & ")", _
+            MsgBox("Unable to open " & Form1.AirportID & " Web page" & Chr(13) & "(" & CommandStr.Trim(Chr(34)) & ")", _
             MsgBoxStyle.OkOnly, "EFB Document Manager")
         End Try
     End Sub

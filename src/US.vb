@@ -418,7 +418,7 @@ Public Class US
             Next
         Catch ex As Exception
             MsgBox("Unable to open " & Form1.AirportID & " Web page" & vbCr & _
-                   "(" & Form1.AirportWeb(count) & ")", , _
+                   "(" & CommandStr.Trim(Chr(34)) & ")", , _
                     "EFB Document Manager")
         End Try
     End Sub

@@ -54,6 +54,15 @@ Public Class OnlineTests
     End Sub
 
     <Fact>
+    Public Sub AnAirportWebPageThatCannotBeOpenedIsNamed()
+        Host.Install()
+        ' Mono's shell execute never opens a web address here, so the job ends in its message.
+        Dim d = Dialogs.Run(Sub() Host.Start("YSSY", "SYDNEY", "YMMM", "http://www.example.com/yssy").Button1.PerformClick(),
+                            Window(Of Form3)(Sub(au) au.Button5.PerformClick()))
+        Assert.Equal("Unable to open YSSY Web page" & vbCr & "(http://www.example.com/yssy)", d.Last)
+    End Sub
+
+    <Fact>
     Public Sub DapChartKeepsPageTwoOnlyWhenAsked()
         Host.Install()
         Dialogs.Run(Sub() Host.Start("YSSY", "SYDNEY", "YMMM").Button1.PerformClick(),
