@@ -2,17 +2,9 @@ Imports WindowsApplication1
 
 ' The browser jobs, through the stand-in engine and the stand-in web server.
 Public Class BrowserTests
-    Shared Function Window(Of T As Form)(ByVal job As Action(Of T)) As Action(Of Form)
-        Return OnlineTests.Window(job)
-    End Function
-
-    Shared Function Main() As Form1
-        Return WindowsApplication1.My.MyProject.Forms.Form1
-    End Function
-
     ' Starts for the airport, opens its region window and runs the job there.
     Shared Function Run(Of T As Form)(ByVal airport() As String, ByVal job As Action(Of T)) As Dialogs
-        Return Dialogs.Run(Sub() Host.Start(airport).Button1.PerformClick(), Window(job))
+        Return Dialogs.Run(Sub() Host.Start(airport).Button1.PerformClick(), Dialogs.Window(job))
     End Function
 
     Shared Function Saved(ByVal folder As String, ByVal name As String) As String
@@ -40,7 +32,7 @@ Public Class BrowserTests
         Host.Install("wrong")
         Dim d = Run(Of Form3)(Sydney, Sub(au)
                                           au.Button6.PerformClick()
-                                          Dialogs.WaitFor(Function() Main().Browsa.IsDisposed)
+                                          Dialogs.WaitFor(Function() Host.MainWindow().Browsa.IsDisposed)
                                       End Sub)
         Assert.Equal("NIS logon unsuccessful. Check credentials in File>Properties>WX", d.Last)
         Assert.Empty(Directory.GetFiles(Host.Efb("YSSY_SYDNEY")))

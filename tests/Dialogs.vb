@@ -5,7 +5,7 @@ Imports WindowsApplication1
 ''' <summary>
 ''' Test helper: runs a job on a UI thread of its own, so that the program's default forms are new,
 ''' answers the modal windows that the job opens, one answer each in turn, and keeps the text of
-''' every message box (answered OK). A file dialog takes a path or an array of paths, Form6 the text
+''' every message box (answered OK). A file dialog takes a path, Form6 the text
 ''' to type, Form4 the text of the entry to pick, any other window an Action(Of Form); Nothing, or
 ''' no answer left, cancels or closes.
 ''' </summary>
@@ -43,6 +43,14 @@ Public Class Dialogs
         t.Join()
         If d.Failure IsNot Nothing Then Throw New Exception(d.Failure.Message, d.Failure)
         Return d
+    End Function
+
+    ''' <summary>An answer for a region or documents window: the job, then Close.</summary>
+    Public Shared Function Window(Of T As Form)(ByVal job As Action(Of T)) As Action(Of Form)
+        Return Sub(f)
+                   job(DirectCast(f, T))
+                   f.Close()
+               End Sub
     End Function
 
     ''' <summary>Pumps the UI thread until the condition holds, for pages that load later.</summary>
@@ -107,9 +115,6 @@ Public Class Dialogs
         ElseIf top.GetType().Name = "DialogForm" Then
             Dim dialog = Field(top, "owner")
             Dim click = If(reply Is Nothing, "OnClickCancelButton", "OnClickOpenSaveButton")
-            If TypeOf reply Is String() Then
-                reply = String.Join(" ", DirectCast(reply, String()).Select(Function(p) """" & p & """"))
-            End If
             If reply IsNot Nothing Then DirectCast(Field(dialog, "fileNameComboBox"), ComboBox).Text = CStr(reply)
             GetType(FileDialog).GetMethod(click, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {Nothing, EventArgs.Empty})
         ElseIf TypeOf reply Is Action(Of Form) Then

@@ -22,9 +22,18 @@ Public Module Host
         Dim app = WindowsApplication1.My.MyProject.Application
         GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance) _
             .SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(args))
-        Dim main = WindowsApplication1.My.MyProject.Forms.Form1
-        main.Show()
-        Return main
+        MainWindow.Show()
+        Return MainWindow
+    End Function
+
+    ''' <summary>The main window that the program's code reaches as Form1.</summary>
+    Public Function MainWindow() As Form1
+        Return WindowsApplication1.My.MyProject.Forms.Form1
+    End Function
+
+    ''' <summary>The folder of the downloaded indexes.</summary>
+    Public Function Index() As String
+        Return Root & "PocketFMS/ExternalAppStorage/EFBManager/"
     End Function
 
     ''' <summary>The EFB-Documents folder, or a path under it.</summary>

@@ -62,7 +62,7 @@ Public Class MainWindowTests
                                 Assert.True(File.Exists(folder & "b.txt"))
                                 main.Button3.PerformClick()
                                 Assert.False(Directory.Exists(folder))
-                            End Sub, {Host.Efb("YSSY_SYDNEY/a.txt")}, {Host.Efb("YSSY_SYDNEY/b.txt")})
+                            End Sub, Host.Efb("YSSY_SYDNEY/a.txt"), Host.Efb("YSSY_SYDNEY/b.txt"))
         Assert.Equal({"The document has been removed from the EFB.",
                       "The document(s) & airport folder have been removed from the EFB."}, d.Messages)
     End Sub
