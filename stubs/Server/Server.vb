@@ -62,7 +62,9 @@ Module Server
                 Dim body(If(headers.ContainsKey("Content-Length"), CInt(headers("Content-Length")), 0) - 1) As Byte
                 Dim got = 0
                 Do While got < body.Length
-                    got += stream.Read(body, got, body.Length - got)
+                    Dim read = stream.Read(body, got, body.Length - got)
+                    If read = 0 Then Exit Sub
+                    got += read
                 Loop
                 Dim url = If(request(1).StartsWith("/"), New Uri("http://" & headers("Host") & request(1)), New Uri(request(1)))
                 Dim form = Fields(url.Query.TrimStart("?"c) & "&" & Encoding.UTF8.GetString(body))
