@@ -2,11 +2,6 @@ Imports WindowsApplication1
 
 ' The browser jobs, through the stand-in engine and the stand-in web server.
 Public Class BrowserTests
-    ' Starts for the airport, opens its region window and runs the job there.
-    Shared Function Run(Of T As Form)(ByVal airport() As String, ByVal job As Action(Of T)) As Dialogs
-        Return Dialogs.Run(Sub() Host.Start(airport).Button1.PerformClick(), Dialogs.Window(job))
-    End Function
-
     Shared Function Saved(ByVal folder As String, ByVal name As String) As String
         Dialogs.WaitFor(Function() File.Exists(Host.Efb(folder & "/" & name)))
         Return File.ReadAllText(Host.Efb(folder & "/" & name))
@@ -19,7 +14,7 @@ Public Class BrowserTests
     Public Sub NaipsLocationBriefingIsSaved()
         Host.Install()
         Dim text As String = ""
-        Run(Of Form3)(Sydney, Sub(au)
+        Dialogs.Airport(Of Form3)(Sydney, Sub(au)
                                   au.Button6.PerformClick()
                                   text = Saved("YSSY_SYDNEY", "YSSY_Location Briefing " & Date.UtcNow.ToString("yyMMdd") & ".txt")
                               End Sub)
@@ -30,7 +25,7 @@ Public Class BrowserTests
     <Fact>
     Public Sub NaipsLogonWithAWrongPasswordIsReported()
         Host.Install("wrong")
-        Dim d = Run(Of Form3)(Sydney, Sub(au)
+        Dim d = Dialogs.Airport(Of Form3)(Sydney, Sub(au)
                                           au.Button6.PerformClick()
                                           Dialogs.WaitFor(Function() Host.MainWindow().Browsa.IsDisposed)
                                       End Sub)
@@ -43,7 +38,7 @@ Public Class BrowserTests
         Host.Install()
         Dim name = "Area20 Briefing " & Date.UtcNow.ToString("yyMMdd") & ".txt"
         Dim text As String = ""
-        Run(Of Form3)(Sydney, Sub(au)
+        Dialogs.Airport(Of Form3)(Sydney, Sub(au)
                                   au.GetNOTAM.Checked = False
                                   au.Button7.PerformClick()
                                   text = Saved("YSSY_SYDNEY", name)
@@ -58,7 +53,7 @@ Public Class BrowserTests
     Public Sub AfdPageIsSavedWithTheCycle()
         Host.Install()
         Dim text As String = ""
-        Run(Of US)({"BOS", "BOSTON", "KZBW"}, Sub(us)
+        Dialogs.Airport(Of US)({"BOS", "BOSTON", "KZBW"}, Sub(us)
                                                   us.Button1.PerformClick()
                                                   text = Saved("BOS_BOSTON", "BOS_AFDdata" & us.USDateStr & ".htm")
                                               End Sub)
@@ -71,7 +66,7 @@ Public Class BrowserTests
     Public Sub CopaPageIsSaved()
         Host.Install()
         Dim text As String = ""
-        Run(Of CA)(Ottawa, Sub(ca)
+        Dialogs.Airport(Of CA)(Ottawa, Sub(ca)
                                ca.Button1.PerformClick()
                                text = Saved("CYOW_OTTAWA", "CYOW_COPA.htm")
                            End Sub)
@@ -84,7 +79,7 @@ Public Class BrowserTests
         Host.Install()
         Dim name = "CYOW_NOTAM Bulletin " & Date.UtcNow.ToString("yyyyMMdd")
         Dim text As String = "", page As String = ""
-        Run(Of CA)(Ottawa, Sub(ca)
+        Dialogs.Airport(Of CA)(Ottawa, Sub(ca)
                                ca.Button2.PerformClick()
                                page = Saved("CYOW_OTTAWA", name & ".htm")
                                text = Saved("CYOW_OTTAWA", name & ".txt")
@@ -102,7 +97,7 @@ Public Class BrowserTests
         Host.Install()
         Dim name = "CYOW_MET Bulletin " & Date.UtcNow.ToString("yyyyMMdd") & ".htm"
         Dim standard As String = "", plain As String = ""
-        Run(Of CA)(Ottawa, Sub(ca)
+        Dialogs.Airport(Of CA)(Ottawa, Sub(ca)
                                ca.Button4.PerformClick()
                                standard = Saved("CYOW_OTTAWA", name)
                                File.Delete(Host.Efb("CYOW_OTTAWA/" & name))

@@ -53,6 +53,11 @@ Public Class Dialogs
                End Sub
     End Function
 
+    ''' <summary>Starts for the airport, opens its region window and runs the job there.</summary>
+    Public Shared Function Airport(Of T As Form)(ByVal args() As String, ByVal job As Action(Of T)) As Dialogs
+        Return Run(Sub() Host.Start(args).Button1.PerformClick(), Window(job))
+    End Function
+
     ''' <summary>Pumps the UI thread until the condition holds, for pages that load later.</summary>
     Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 20)
         Dim limit = Date.Now.AddSeconds(seconds)

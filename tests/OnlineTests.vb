@@ -27,39 +27,35 @@ Public Class OnlineTests
     <Fact>
     Public Sub AustraliaForAnAirportChecksItsEntries()
         Host.Install()
-        Dialogs.Run(Sub() Host.Start("YSSY", "SYDNEY", "YMMM").Button1.PerformClick(),
-                    Dialogs.Window(Of Form3)(Sub(au)
-                                                 Assert.Equal("ERSA FAC listing for YSSY", au.Button2.Text)
-                                                 Assert.Equal("DAP Aerodrome Chart for YSSY", au.Button1.Text)
-                                                 Assert.Equal("NAIPS Area 20 Briefing", au.Button7.Text)
-                                                 Assert.Equal("No known Web page for YSSY", au.Button5.Text)
-                                             End Sub))
-        Dialogs.Run(Sub() Host.Start("YSCN", "CAMDEN", "YMMM").Button1.PerformClick(),
-                    Dialogs.Window(Of Form3)(Sub(au)
-                                                 Assert.Equal("YSCN doesn't have a DAP Aerodrome Chart", au.Button1.Text)
-                                                 Assert.False(au.Button1.Enabled)
-                                             End Sub))
+        Dialogs.Airport(Of Form3)({"YSSY", "SYDNEY", "YMMM"}, Sub(au)
+                                                                  Assert.Equal("ERSA FAC listing for YSSY", au.Button2.Text)
+                                                                  Assert.Equal("DAP Aerodrome Chart for YSSY", au.Button1.Text)
+                                                                  Assert.Equal("NAIPS Area 20 Briefing", au.Button7.Text)
+                                                                  Assert.Equal("No known Web page for YSSY", au.Button5.Text)
+                                                              End Sub)
+        Dialogs.Airport(Of Form3)({"YSCN", "CAMDEN", "YMMM"}, Sub(au)
+                                                                  Assert.Equal("YSCN doesn't have a DAP Aerodrome Chart", au.Button1.Text)
+                                                                  Assert.False(au.Button1.Enabled)
+                                                              End Sub)
     End Sub
 
     <Fact>
     Public Sub AnAirportWebPageThatCannotBeOpenedIsNamed()
         Host.Install()
         ' Mono's shell execute never opens a web address here, so the job ends in its message.
-        Dim d = Dialogs.Run(Sub() Host.Start("YSSY", "SYDNEY", "YMMM", "http://www.example.com/yssy").Button1.PerformClick(),
-                            Dialogs.Window(Of Form3)(Sub(au) au.Button5.PerformClick()))
+        Dim d = Dialogs.Airport(Of Form3)({"YSSY", "SYDNEY", "YMMM", "http://www.example.com/yssy"}, Sub(au) au.Button5.PerformClick())
         Assert.Equal("Unable to open YSSY Web page" & vbCr & "(http://www.example.com/yssy)", d.Last)
     End Sub
 
     <Fact>
     Public Sub DapChartKeepsPageTwoOnlyWhenAsked()
         Host.Install()
-        Dialogs.Run(Sub() Host.Start("YSSY", "SYDNEY", "YMMM").Button1.PerformClick(),
-                    Dialogs.Window(Of Form3)(Sub(au)
-                                                 au.Button1.PerformClick()
-                                                 Assert.False(File.Exists(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_2.pdf")))
-                                                 au.Page1Only.Checked = False
-                                                 au.Button1.PerformClick()
-                                             End Sub))
+        Dialogs.Airport(Of Form3)({"YSSY", "SYDNEY", "YMMM"}, Sub(au)
+                                                                  au.Button1.PerformClick()
+                                                                  Assert.False(File.Exists(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_2.pdf")))
+                                                                  au.Page1Only.Checked = False
+                                                                  au.Button1.PerformClick()
+                                                              End Sub)
         Assert.StartsWith("%PDF", File.ReadAllText(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_1.pdf")))
         Assert.True(File.Exists(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_2.pdf")))
     End Sub
@@ -84,16 +80,14 @@ Public Class OnlineTests
     Public Sub ErsaFacComesFromTheCurrentCycleOrThePendingOne()
         Host.Install()
         Dim cycles = AustralianCycles()
-        Dialogs.Run(Sub() Host.Start("YMML", "MELBOURNE", "YMMM").Button1.PerformClick(),
-                    Dialogs.Window(Of Form3)(Sub(au) au.Button2.PerformClick()))
+        Dialogs.Airport(Of Form3)({"YMML", "MELBOURNE", "YMMM"}, Sub(au) au.Button2.PerformClick())
         Assert.True(File.Exists(Host.Efb("YMML_MELBOURNE/YMML_ERSA_FAC_" & cycles(0).ToString("dd-MMM-yyyy") & ".pdf")))
         ' A cycle index that already names the next cycle: the site still holds it as pending.
         Directory.CreateDirectory(Host.Index())
         File.WriteAllLines(Host.Index() & "cycleindex", {"Cycle dates", "***AS", cycles(1).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture),
                                                     cycles(1).AddDays(28).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture), "***END"})
         File.Delete(Host.Index() & "ersaindex")
-        Dialogs.Run(Sub() Host.Start("YMML", "MELBOURNE", "YMMM").Button1.PerformClick(),
-                    Dialogs.Window(Of Form3)(Sub(au) au.Button2.PerformClick()))
+        Dialogs.Airport(Of Form3)({"YMML", "MELBOURNE", "YMMM"}, Sub(au) au.Button2.PerformClick())
         Assert.True(File.Exists(Host.Efb("YMML_MELBOURNE/YMML_ERSA_FAC_" & cycles(1).ToString("dd-MMM-yyyy") & ".pdf")))
         Assert.Equal("http://www.airservicesaustralia.com/aip/pending/ersa/", File.ReadAllLines(Host.Index() & "ersaindex")(0))
     End Sub
@@ -105,11 +99,10 @@ Public Class OnlineTests
         File.WriteAllText(Host.Index() & "dapindex", "YSSY" & vbTab & "SYDNEY" & vbTab & "YSSYAD09.pdf" & vbTab)
         File.WriteAllLines(Host.Index() & "cycleindex", {"Cycle dates", "***AS", Date.Today.AddDays(-3).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture),
                                                     Date.Today.AddDays(25).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture), "***END"})
-        Dim d = Dialogs.Run(Sub() Host.Start("YSSY", "SYDNEY", "YMMM").Button1.PerformClick(),
-                            Dialogs.Window(Of Form3)(Sub(au)
-                                                         Assert.Equal("YSSY doesn't have an ERSA FAC listing", au.Button2.Text)
-                                                         au.Button1.PerformClick()
-                                                     End Sub))
+        Dim d = Dialogs.Airport(Of Form3)({"YSSY", "SYDNEY", "YMMM"}, Sub(au)
+                                                                          Assert.Equal("YSSY doesn't have an ERSA FAC listing", au.Button2.Text)
+                                                                          au.Button1.PerformClick()
+                                                                      End Sub)
         Assert.Equal({"Could not obtain the ERSA index.", "Unable to obtain the document at this time."}, d.Messages)
     End Sub
 
@@ -117,11 +110,10 @@ Public Class OnlineTests
     Public Sub NewZealandChartMakesTheAirportFolderThenCannotOpenIt()
         Host.Install()
         Dim failure = Assert.Throws(Of Exception)(
-            Sub() Dialogs.Run(Sub() Host.Start("NZAA", "AUCKLAND", "NZZC").Button1.PerformClick(),
-                              Dialogs.Window(Of NZ)(Sub(nz)
-                                                        Assert.Equal("NZAIP Aerodrome Chart for NZAA", nz.Button1.Text)
-                                                        nz.Button1.PerformClick()
-                                                    End Sub)))
+            Sub() Dialogs.Airport(Of NZ)({"NZAA", "AUCKLAND", "NZZC"}, Sub(nz)
+                                                                           Assert.Equal("NZAIP Aerodrome Chart for NZAA", nz.Button1.Text)
+                                                                           nz.Button1.PerformClick()
+                                                                       End Sub))
         Assert.IsType(Of ComponentModel.Win32Exception)(failure.InnerException)
         Assert.True(Directory.Exists(Host.Efb("NZAA_AUCKLAND")))
         Assert.Equal({"NZAA", "AUCKLAND", "I"}, File.ReadAllLines(Host.Index() & "nzindex")(1).Split(ControlChars.Tab))
