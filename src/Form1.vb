@@ -642,9 +642,11 @@ Partial Public Class Form1
                 Old = Date.Parse(TmpArray(0), df)
                 ' This returns the last date in the section that is not after today, so the
                 ' section must list dates in ascending order. For example, with dates A, B and C
-                ' and today between B and C, the result is B.
+                ' and today between B and C, the result is B; with today after C, it is C.
                 Do Until (MyReader.EndOfData = True) Or (Done = True) Or (Strings.Left(TmpArray(0), 3) = "***")
                     TmpArray = MyReader.ReadFields
+                    ' The next section's header ends this one, whose last date is still in force.
+                    If Strings.Left(TmpArray(0), 3) = "***" Then Return Old
                     New1 = Date.Parse(TmpArray(0), df)
                     If New1 > Date.Today Then
                         Done = True

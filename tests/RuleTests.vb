@@ -33,11 +33,14 @@ Public Class RuleTests
     Public Sub GetCycleDateGivesTheLastDateOfTheSectionNotAfterToday()
         Dim cycles = Path.GetTempFileName()
         Dim day = Function(n As Integer) Date.Today.AddDays(n).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture)
+        ' The Australian section has no date after today: its last one is still in force.
         File.WriteAllLines(cycles, {"cycle dates", "***US", day(-40), day(-12), day(16), "***AS",
-                                    day(-30), day(-2), day(26), day(54), "***END"})
+                                    day(-30), day(-2), "***END"})
         Dim main As New Form1
-        Assert.Equal(Date.Today.AddDays(-2), main.GetCycleDate(cycles, "AS"))
-        Assert.Equal(Date.Today.AddDays(-12), main.GetCycleDate(cycles, "US"))
+        Dim found As New List(Of Date)
+        Dim d = Dialogs.Run(Sub() found.AddRange({main.GetCycleDate(cycles, "AS"), main.GetCycleDate(cycles, "US")}))
+        Assert.Equal({Date.Today.AddDays(-2), Date.Today.AddDays(-12)}, found)
+        Assert.Empty(d.Messages)
     End Sub
 
     <Fact>
