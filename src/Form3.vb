@@ -936,16 +936,16 @@ Public Class Form3
                         'Now add the airport to the database
                         Form1.ERSAAirportList(ListIndex, 0) = Form1.AIPID
                         Form1.ERSAAirportList(ListIndex, 1) = Form1.AIPAirportName
-                    End If
-                    ' Find the next entry (if it exists)
-                    NextAirportPointer = InStr(AirportPointer + 10, Form1.RawString, "FAC_Y")
-                    If NextAirportPointer = 0 Then
-                        Form1.EOFreached = True
+                        ' Write the current line to the ERSAindexfile
+                        My.Computer.FileSystem.WriteAllText(ERSAIndex, vbNewLine & Form1.AIPID & vbTab & Form1.AIPAirportName, True)
                     End If
                 End If
+                ' Find the next entry (if it exists), also after a rejected one
+                NextAirportPointer = InStr(AirportPointer + 10, Form1.RawString, "FAC_Y")
+                If NextAirportPointer = 0 Then
+                    Form1.EOFreached = True
+                End If
                 AirportPointer = AirportPointer + 10
-                ' Write the current line to the ERSAindexfile
-                My.Computer.FileSystem.WriteAllText(ERSAIndex, vbNewLine & Form1.AIPID & vbTab & Form1.AIPAirportName, True)
             Loop
             ERSATotal = ListIndex   ' The total number of ERSA entries is equal to the last entry number
             ERSAIndexInMemory = True

@@ -101,7 +101,8 @@ Module Sites
     End Function
 
     ' The Australian AIP: the DAP index and charts, the ERSA index of the cycle in force (ver=1) or
-    ' of the next one (ver=2) and its FAC documents, and the conditions of use.
+    ' of the next one (ver=2), whose last FAC link is not an airport's, and its FAC documents, and
+    ' the conditions of use.
     Function Aip(ByVal path As String, ByVal form As Dictionary(Of String, String)) As Reply
         Dim current = Cycle(28).ToString("dd-MMM-yyyy")
         Dim pending = Cycle(28, 1).ToString("dd-MMM-yyyy")
@@ -110,7 +111,8 @@ Module Sites
             Return Page("ERSA", "<h2>En Route Supplement Australia effective " & effective & "</h2>" & vbLf &
                         "<ul><li>GENERAL</li><li>AERODROMES</li></ul><b>AERODROMES</b>" & vbLf & "<table>" & vbLf &
                         String.Concat(Australia.Select(Function(a) "<tr><td class=""name"">" & a(2) & "</td><td><a href=""FAC_" & a(1) &
-                                                                   "_" & effective & ".pdf"">FAC</a></td></tr>" & vbLf)) & "</table>")
+                                                                   "_" & effective & ".pdf"">FAC</a></td></tr>" & vbLf)) &
+                        "<tr><td class=""name"">AERODROME NOTES</td><td><a href=""FAC_YNOTE_" & effective & ".pdf"">FAC</a></td></tr>" & vbLf & "</table>")
         ElseIf path = "/aip/aip.asp" Then
             Return Page("AIS Publications", "<h1>AIS Publications Conditions of Use</h1>")
         ElseIf path = "/aip/current/dap/AeroProcChartsTOC.htm" Then
