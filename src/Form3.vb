@@ -145,9 +145,9 @@ Public Class Form3
         If Form1.CycleIndexAvailable Then
             ' ERSADateStr feeds the index URL, the "</h2>" date check and every FAC file name
             ' (FAC_<ID>_<date>.pdf on the server, <ID>_ERSA_FAC_<date>.pdf locally), so all of
-            ' them share this one dd-MMM-yyyy text. MMM is the current culture's abbreviated month
-            ' name.
-            ERSADateStr = Form1.GetCycleDate(Form1.CycleIndex, "AS").ToString("dd-MMM-yyyy")
+            ' them share this one dd-MMM-yyyy text. MMM is the site's English abbreviated month
+            ' name, whatever the user's regional settings.
+            ERSADateStr = Form1.GetCycleDate(Form1.CycleIndex, "AS").ToString("dd-MMM-yyyy", Globalization.CultureInfo.InvariantCulture)
         Else
             Button2.Text = "Cycle Index not found. ERSA unavailable"
             Button2.Enabled = False

@@ -29,7 +29,7 @@ Public Class US
         USIndex = Form1.IndexPath & "usindex"
         USIndexInMemory = False
         USIndexFileCurrent = False
-        USDateStr = Form1.GetCycleDate(Form1.CycleIndex, "US").ToString("ddMMMyyyy")
+        USDateStr = Form1.GetCycleDate(Form1.CycleIndex, "US").ToString("ddMMMyyyy", Globalization.CultureInfo.InvariantCulture)
 
         If My.Computer.FileSystem.FileExists(USIndex) Then
             Using USIndexReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(USIndex)

@@ -80,8 +80,14 @@ Public Class OnlineTests
     Public Sub ErsaFacComesFromTheCurrentCycleOrThePendingOne()
         Host.Install()
         Dim cycles = AustralianCycles()
-        Dialogs.Airport(Of Form3)({"YMML", "MELBOURNE", "YMMM"}, Sub(au) au.Button2.PerformClick())
+        ' Under regional settings with other month names too.
+        Dialogs.Run(Sub()
+                        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+                        Host.Start("YMML", "MELBOURNE", "YMMM").Button1.PerformClick()
+                    End Sub, Dialogs.Window(Of Form3)(Sub(au) au.Button2.PerformClick()))
         Assert.True(File.Exists(Host.Efb("YMML_MELBOURNE/YMML_ERSA_FAC_" & cycles(0).ToString("dd-MMM-yyyy") & ".pdf")))
+        ' The index keeps the airports alone, past the last FAC link, which is not an airport's.
+        Assert.Equal(7, File.ReadAllLines(Host.Index() & "ersaindex").Length)
         ' A cycle index that already names the next cycle: the site still holds it as pending.
         Directory.CreateDirectory(Host.Index())
         File.WriteAllLines(Host.Index() & "cycleindex", {"Cycle dates", "***AS", cycles(1).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture),

@@ -91,7 +91,7 @@ Module Sites
             Case "/EFBManager/areaindex.txt"
                 rows = {"Airport briefing areas", "***"}.Concat(Australia.Select(Function(a) a(1) & vbTab & "Area " & a(3)))
             Case "/EFBManager/usindex.txt"
-                rows = {Cycle(56).ToString("ddMMMyyyy")}.Concat(UnitedStates.Select(Function(a) a(1) & vbTab & a(2) & vbTab & a(3)))
+                rows = {Cycle(56).ToString("ddMMMyyyy", CultureInfo.InvariantCulture)}.Concat(UnitedStates.Select(Function(a) a(1) & vbTab & a(2) & vbTab & a(3)))
             Case "/EFBManager/COPA_ARPT.txt"
                 rows = Canada.Select(Function(a) a(1) & vbTab & a(2) & vbTab & a(3) & vbTab & a(4))
             Case Else
@@ -104,8 +104,8 @@ Module Sites
     ' of the next one (ver=2), whose last FAC link is not an airport's, and its FAC documents, and
     ' the conditions of use.
     Function Aip(ByVal path As String, ByVal form As Dictionary(Of String, String)) As Reply
-        Dim current = Cycle(28).ToString("dd-MMM-yyyy")
-        Dim pending = Cycle(28, 1).ToString("dd-MMM-yyyy")
+        Dim current = Cycle(28).ToString("dd-MMM-yyyy", CultureInfo.InvariantCulture)
+        Dim pending = Cycle(28, 1).ToString("dd-MMM-yyyy", CultureInfo.InvariantCulture)
         If path = "/aip/aip.asp" AndAlso Value(form, "pg") = "40" Then
             Dim effective = If(Value(form, "ver") = "2", pending, current)
             Return Page("ERSA", "<h2>En Route Supplement Australia effective " & effective & "</h2>" & vbLf &
