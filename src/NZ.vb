@@ -270,8 +270,9 @@ Public Class NZ
         AirportPointer = InStr(1, Form1.RawString, "<h2 class=""home"">", CompareMethod.Binary)
 
         ' Starts from whichever airport link comes first, a "pdf/" link or a "tree=" link.
-        If InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary) < InStr(AirportPointer, Form1.RawString, _
-            "tree=", CompareMethod.Binary) Or InStr(AirportPointer, Form1.RawString, "tree=", CompareMethod.Binary) <> 0 Then
+        If (InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary) < InStr(AirportPointer, Form1.RawString, _
+            "tree=", CompareMethod.Binary) And InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary) <> 0) _
+            Or InStr(AirportPointer, Form1.RawString, "tree=", CompareMethod.Binary) = 0 Then
             AirportPointer = InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary)
         Else
             AirportPointer = InStr(AirportPointer, Form1.RawString, "tree=", CompareMethod.Binary)
@@ -312,8 +313,9 @@ Public Class NZ
                 ' get next one
                 AirportPointer = AirportPointer + 10
                 ' If I find pdf/ but it is before tree= then use it, otherwise start looking for tree=
-                If InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary) <= InStr(AirportPointer, Form1.RawString, _
-                    "tree=", CompareMethod.Binary) Or InStr(AirportPointer, Form1.RawString, "tree=", CompareMethod.Binary) = 0 Then
+                If (InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary) <= InStr(AirportPointer, Form1.RawString, _
+                    "tree=", CompareMethod.Binary) And InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary) <> 0) _
+                    Or InStr(AirportPointer, Form1.RawString, "tree=", CompareMethod.Binary) = 0 Then
                     NextAirportPointer = InStr(AirportPointer, Form1.RawString, "pdf/", CompareMethod.Binary)
                 Else
                     NextAirportPointer = InStr(AirportPointer, Form1.RawString, "tree=", CompareMethod.Binary)

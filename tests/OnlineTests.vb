@@ -122,7 +122,10 @@ Public Class OnlineTests
                                                                        End Sub))
         Assert.IsType(Of ComponentModel.Win32Exception)(failure.InnerException)
         Assert.True(Directory.Exists(Host.Efb("NZAA_AUCKLAND")))
-        Assert.Equal({"NZAA", "AUCKLAND", "I"}, File.ReadAllLines(Host.Index() & "nzindex")(1).Split(ControlChars.Tab))
+        ' The index starts at the first link and ends at the last, whichever kind each is.
+        Dim rows = File.ReadAllLines(Host.Index() & "nzindex")
+        Assert.Equal({"NZAA", "AUCKLAND", "I"}, rows(0).Split(ControlChars.Tab))
+        Assert.Equal({"NZWN", "WELLINGTON", "I"}, rows(4).Split(ControlChars.Tab))
     End Sub
 
     <Fact>
