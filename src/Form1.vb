@@ -508,7 +508,8 @@ Partial Public Class Form1
     Public Sub OpenEFBDocs(ByVal id As String)
         'Get all the EFB documents that apply to this airportID... 
 
-        Dim Tmp As String = Dir(EFBPath & id & "*", FileAttribute.Directory)
+        ' Only ID_Name folders match, so a longer ID that starts with this one is not taken.
+        Dim Tmp As String = Dir(EFBPath & id & "_*", FileAttribute.Directory)
 
         If Tmp = "" Then
             AirportPath = EFBPath & id
@@ -565,7 +566,10 @@ Partial Public Class Form1
 
 
         'We must have a single Airport ID mapped to a single airport Name path
-        CurrentFolder = Dir(EFBPath & AirportID & "*", FileAttribute.Directory)
+        ' Only the bare ID folder and ID_Name folders belong to this ID; a longer ID that starts
+        ' with it does not.
+        CurrentFolder = Dir(EFBPath & AirportID & "_*", FileAttribute.Directory)
+        If CurrentFolder = "" And My.Computer.FileSystem.DirectoryExists(PathToAssignTo) Then CurrentFolder = AirportID
         If CurrentFolder = "" Then
             'Create it since it is not there
             My.Computer.FileSystem.CreateDirectory(AirportPath)

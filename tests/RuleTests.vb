@@ -26,6 +26,13 @@ Public Class RuleTests
                         main.SetupEFBAirportPath()
                         Assert.EndsWith("YMML_MELBOURNE\", main.AirportPath)
                         Assert.False(Directory.Exists(Host.Efb("YMML_MELBOURNE INTL")))
+                        ' A longer ID that starts with this one has a folder of its own.
+                        Directory.CreateDirectory(Host.Efb("ABCD_DELTA"))
+                        main.PFMSAirportName = "ALPHA"
+                        main.AirportID = "ABC"
+                        main.SetupEFBAirportPath()
+                        Assert.EndsWith("ABC_ALPHA\", main.AirportPath)
+                        Assert.True(Directory.Exists(Host.Efb("ABC_ALPHA")))
                     End Sub)
     End Sub
 
