@@ -368,8 +368,10 @@ Partial Public Class Form1
                         My.Computer.FileSystem.DeleteFile(SourceDocument)
                         'get Folder name where document was stored prior to its removal for checking if empty
                         DeleteFolder = System.IO.Path.GetDirectoryName(SourceDocument)
-                        'If no files remain in the folder (and not on Windows NT 5), remove the folder as well
-                        If (Directory.GetFiles(DeleteFolder).Length = 0) And (InStr(System.Environment.OSVersion.ToString, "NT 5") = 0) Then
+                        'If no files remain in an airport folder (and not on Windows NT 5), remove the folder as well.
+                        'The EFB folder itself, which holds every airport folder, is never removed.
+                        If (Directory.GetFiles(DeleteFolder).Length = 0) And (InStr(System.Environment.OSVersion.ToString, "NT 5") = 0) _
+                            And (Path.GetFullPath(DeleteFolder & "\") <> Path.GetFullPath(EFBPath)) Then
                             My.Computer.FileSystem.DeleteDirectory(DeleteFolder, FileIO.DeleteDirectoryOption.DeleteAllContents)
                             MsgBox("The document(s) & airport folder have been removed from the EFB.", , "EFB Document Manager")
                             'The airport folder is gone, so there is nothing left to view or remove for this airport

@@ -56,14 +56,19 @@ Public Class MainWindowTests
                                 Directory.CreateDirectory(folder)
                                 File.WriteAllText(folder & "a.txt", "a")
                                 File.WriteAllText(folder & "b.txt", "b")
+                                File.WriteAllText(Host.Efb("loose.txt"), "c")
                                 Dim main = Host.Start()
+                                ' The last loose file of the EFB folder goes, the folder stays.
+                                main.Button3.PerformClick()
+                                Assert.False(File.Exists(Host.Efb("loose.txt")))
+                                Assert.True(File.Exists(folder & "a.txt"))
                                 main.Button3.PerformClick()
                                 Assert.False(File.Exists(folder & "a.txt"))
                                 Assert.True(File.Exists(folder & "b.txt"))
                                 main.Button3.PerformClick()
                                 Assert.False(Directory.Exists(folder))
-                            End Sub, Host.Efb("YSSY_SYDNEY/a.txt"), Host.Efb("YSSY_SYDNEY/b.txt"))
-        Assert.Equal({"The document has been removed from the EFB.",
+                            End Sub, Host.Efb("loose.txt"), Host.Efb("YSSY_SYDNEY/a.txt"), Host.Efb("YSSY_SYDNEY/b.txt"))
+        Assert.Equal({"The document has been removed from the EFB.", "The document has been removed from the EFB.",
                       "The document(s) & airport folder have been removed from the EFB."}, d.Messages)
     End Sub
 
