@@ -473,8 +473,10 @@ Partial Public Class Form1
                 ' With no resolver, Load does not fetch external DTDs or entities named in the
                 ' file.
                 XmlDoc.XmlResolver = Nothing
-                XmlDoc.Load(FPFile)
                 Try
+                    ' A file that is not XML throws here into the Catch, which reports an invalid
+                    ' plan.
+                    XmlDoc.Load(FPFile)
                     Dim Node As Xml.XmlNode
                     ' A plan with no departure node gives Nothing here. Reading InnerText then
                     ' throws into the Catch, which reports an invalid plan.

@@ -114,11 +114,14 @@ Public Class MainWindowTests
         Host.Install()
         Dim plan = Path.GetTempFileName()
         File.WriteAllText(plan, "<Other><META /></Other>")
+        Dim notXml = Path.GetTempFileName()
+        File.WriteAllText(notXml, "not a plan")
         Dim d = Dialogs.Run(Sub()
                                 Dim main = Host.Start()
                                 main.Button5.Enabled = True
                                 main.Button5.PerformClick()
-                            End Sub, plan)
-        Assert.Equal("Selected file is not a valid PocketFMS FlightPlan", d.Last)
+                                main.Button5.PerformClick()
+                            End Sub, plan, notXml)
+        Assert.Equal({"Selected file is not a valid PocketFMS FlightPlan", "Selected file is not a valid PocketFMS FlightPlan"}, d.Messages)
     End Sub
 End Class
