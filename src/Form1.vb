@@ -703,6 +703,8 @@ Partial Public Class Form1
             Dim Response As System.Net.WebResponse
             ' Any exception, including an HTTP error status raised by GetResponse, gives False.
             Response = Request.GetResponse()
+            ' Closing the response frees its connection for the next request.
+            Response.Close()
             Return True
         Catch ex As Exception
             URLAvailable = False

@@ -115,6 +115,12 @@ Public Class OnlineTests
     <Fact>
     Public Sub NewZealandChartMakesTheAirportFolderThenCannotOpenIt()
         Host.Install()
+        ' Each window with an index no longer current checks the site again; no check keeps its
+        ' connection.
+        For Each i In {1, 2}
+            Dim d = Dialogs.Airport(Of NZ)({"NZAA", "AUCKLAND", "NZZC"}, Sub(nz) File.SetLastWriteTime(Host.Index() & "nzindex", Date.Now.AddHours(-5)))
+            Assert.Empty(d.Messages)
+        Next
         Dim failure = Assert.Throws(Of Exception)(
             Sub() Dialogs.Airport(Of NZ)({"NZAA", "AUCKLAND", "NZZC"}, Sub(nz)
                                                                            Assert.Equal("NZAIP Aerodrome Chart for NZAA", nz.Button1.Text)
