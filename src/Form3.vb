@@ -661,6 +661,8 @@ Public Class Form3
 
         ' Set up the path to EFB\airportID
         Form1.SetupEFBAirportPath()
+        ' A page 2 from an earlier chart is not this one's.
+        Form1.EFBDoc2 = ""
 
         ' Now try for all the docs
         ' If there is a page 2, and user hasn't checked the page-1-only checkbox, try to get page 2.

@@ -55,6 +55,10 @@ Public Class OnlineTests
                                                                   Assert.False(File.Exists(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_2.pdf")))
                                                                   au.Page1Only.Checked = False
                                                                   au.Button1.PerformClick()
+                                                                  ' Page 1 alone again: the page 2 already saved is not opened.
+                                                                  au.Page1Only.Checked = True
+                                                                  au.Button1.PerformClick()
+                                                                  Assert.EndsWith("PAGE_1.pdf""", au.CommandStr)
                                                               End Sub)
         Assert.StartsWith("%PDF", File.ReadAllText(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_1.pdf")))
         Assert.True(File.Exists(Host.Efb("YSSY_SYDNEY/YSSY_AERODROME_CHART_PAGE_2.pdf")))
