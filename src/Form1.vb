@@ -66,7 +66,7 @@ Partial Public Class Form1
         PFMSServerPath = "http://navfarm.pocketfms.com/EFBManager/"
 
         Try
-            PFMSFoldername = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\PocketFMS", "PocketFMSUserStorageRoot", Nothing) & "PocketFMS"
+            PFMSFoldername = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\PocketFMS", "PocketFMSUserStorageRoot", Nothing).ToString & "PocketFMS"
         Catch
             'No paths available indicates to us that the PocketFMS program is not installed...
             MsgBox("Unable to retrieve PocketFMS Registry values." & vbCr & vbCr & "EFB Document Manager cannot continue.", , "EFB Document Manager")
