@@ -165,8 +165,8 @@ Public Class CA
                 ' not in the Location index in the config file
                 ' ask User for airport.
                 Form1.WhoCallsForm6 = "COPA"
-                Form6.Text = "Enter Airport ID"
                 EnterUserAirportID = New Form6
+                EnterUserAirportID.Text = "Enter Airport ID"
                 EnterUserAirportID.ShowDialog()
                 If Form1.AirportID = "" Then
                     Me.Cursor = Cursors.Default

@@ -288,8 +288,8 @@ Partial Public Class Form1
                 'Do this if the command line was not used...
                 If CommandLineStart = False Then
                     WhoCallsForm6 = "COPY"
-                    My.Forms.Form6.Text = "Enter Airport ID"
                     EnterUserAirportID = New Form6
+                    EnterUserAirportID.Text = "Enter Airport ID"
                     EnterUserAirportID.ShowDialog()
                 End If
 
