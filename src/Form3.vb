@@ -369,15 +369,15 @@ Public Class Form3
         ' Look for the end of the current entry (start of the next entry)
         NextAirportPointer = InStr(AirportPointer + 10, Form1.RawString, "<h3 style")
 
-        ' If "MainSection" is absent, AirportPointer is 0 and the heading search starts at 10. If
-        ' no second "<h3 style" heading exists, the page is rejected and DAPIndexInMemory stays
-        ' False.
+        ' If "MainSection" is absent, AirportPointer is 0, the heading search starts at 10 and the
+        ' first pass searches from the page's start. If no second "<h3 style" heading exists, the
+        ' page is rejected and DAPIndexInMemory stays False.
         If NextAirportPointer <> 0 Then
             ' We haven't reached the last entry in the index yet. Keep going.
             Do Until Form1.EOFreached
 
                 ' Each pass handles one airport, starting at the next "<h3 style" heading.
-                AirportPointer = InStr(AirportPointer, Form1.RawString, "<h3 style")
+                AirportPointer = InStr(Math.Max(AirportPointer, 1), Form1.RawString, "<h3 style")
                 ' The +2 skips the "'>" that closes the heading tag, so StartName is the first
                 ' character of the name.
                 Form1.StartName = InStr(AirportPointer, Form1.RawString, "'>") + 2
