@@ -865,6 +865,8 @@ Public Class Form3
                 MsgBox("Could not obtain the ERSA index.", MsgBoxStyle.OkOnly, "EFB Document Manager")
                 ERSAIndexInMemory = False
                 Button2.Enabled = False
+                MyWebClient.Dispose()
+                Me.Cursor = Cursors.Default
                 Exit Sub
             End If
         End If

@@ -205,12 +205,14 @@ Public Class NZ
             Else
                 MsgBox("ERROR - Unable to access NZ AIP at this time.", _
                        MsgBoxStyle.OkOnly, "EFB Document Manager")
+                wclient.Dispose()
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
         Catch ex As Exception
             MsgBox("ERROR - Unable to access NZ AIP at this time.", _
                    MsgBoxStyle.OkOnly, "EFB Document Manager")
+            wclient.Dispose()
             Me.Cursor = Cursors.Default
             Exit Sub
         End Try

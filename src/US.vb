@@ -273,6 +273,7 @@ Public Class US
 
         Catch Exception1 As Exception
             MsgBox("Could not add the document to the EFB.", , "EFB Document Manager")
+            Cursor = Cursors.Default
             Exit Sub
         End Try
 
