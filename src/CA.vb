@@ -23,7 +23,7 @@ Public Class CA
     Dim SelUserAirportID As Form4       ' instance of the form to select a duplicate Airport ID
     Dim EnterUserAirportID As Form6     ' instance of the form to enter new Airport ID
 
-    Public Sub Form9_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Public Sub CA_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         CenterToParent()
 
@@ -69,7 +69,7 @@ Public Class CA
         End If
     End Sub
 
-    Public Sub Form9_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Public Sub CA_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Resets a wait cursor that may have been left on when the form closes.
         Me.Cursor = Cursors.Default
     End Sub

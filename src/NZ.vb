@@ -12,7 +12,7 @@ Public Class NZ
     Dim MyProcess2 As New Process()
     Dim SelUserAirportID As Form4
 
-    Public Sub Form5_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Public Sub NZ_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         CenterToParent()
         Me.Text = "NZ Documents"

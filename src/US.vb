@@ -23,7 +23,7 @@ Public Class US
     Private SelUserAirportID As Form4
 
 
-    Public Sub Form7_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Public Sub US_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CenterToParent()
 
         USIndex = Form1.IndexPath & "usindex"
@@ -72,7 +72,7 @@ Public Class US
         End If
     End Sub
 
-    Public Sub Form7_FormClosing(ByVal sender As System.Object, ByVal e As _
+    Public Sub US_FormClosing(ByVal sender As System.Object, ByVal e As _
                 System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Handlers set the wait cursor and some exit paths do not restore it.
         Cursor = Cursors.Default
