@@ -173,7 +173,7 @@ Public Class CA
                     Exit Sub
                 End If
             End If
-            Dim P1, a As Integer
+            Dim P1, P2 As Integer
             Form1.SetupEFBAirportPath()
 
             Form1.EFBDocname = Form1.AirportID + "_COPA.htm"
@@ -184,22 +184,22 @@ Public Class CA
             End If
 
             P1 = 1
-            a = InStr(P1, Form1.RawString, "<p><a href=", CompareMethod.Binary)
-            ' Mid(s, P1, a - P1) copies from P1 up to the marker at a, without the marker. If a
+            P2 = InStr(P1, Form1.RawString, "<p><a href=", CompareMethod.Binary)
+            ' Mid(s, P1, P2 - P1) copies from P1 up to the marker at P2, without the marker. If a
             ' marker is missing, the start or length becomes invalid, Mid raises, and the Catch
             ' shows the message.
-            My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, Mid(Form1.RawString, P1, a - P1), True)
+            My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, Mid(Form1.RawString, P1, P2 - P1), True)
 
             ' The three slices keep the page top, the table block up to "<p>Help us keep", and the
             ' closing tags, and drop everything in between.
-            P1 = InStr(a, Form1.RawString, "<table width=""600", CompareMethod.Binary)
-            a = InStr(P1, Form1.RawString, "<p>Help us keep", CompareMethod.Binary)
-            My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, Mid(Form1.RawString, P1, a - P1), True)
+            P1 = InStr(P2, Form1.RawString, "<table width=""600", CompareMethod.Binary)
+            P2 = InStr(P1, Form1.RawString, "<p>Help us keep", CompareMethod.Binary)
+            My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, Mid(Form1.RawString, P1, P2 - P1), True)
 
-            P1 = InStr(a, Form1.RawString, "</body>", CompareMethod.Binary)
-            a = InStr(P1, Form1.RawString, "</html>", CompareMethod.Binary) + 7
+            P1 = InStr(P2, Form1.RawString, "</body>", CompareMethod.Binary)
+            P2 = InStr(P1, Form1.RawString, "</html>", CompareMethod.Binary) + 7
             ' The +7 is the length of "</html>", so that tag is included in the last slice.
-            My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, Mid(Form1.RawString, P1, a - P1), True)
+            My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, Mid(Form1.RawString, P1, P2 - P1), True)
         Catch ex As Exception
             MsgBox("Could not add the document to the EFB.", , "EFB Document Manager")
             Exit Sub
@@ -428,10 +428,10 @@ Public Class CA
             ' click Bulletin get-bulletin
             Form1.WhoCallsCANotam = "CANotamBulletin"
             collection = Form1.CANotamForm.WebBrowser1.Document.GetElementsByTagName("Input")
-            Dim a As HtmlElement
-            For Each a In collection
-                If a.GetAttribute("name").Equals("get-bulletin") Then
-                    a.InvokeMember("click")
+            Dim input As HtmlElement
+            For Each input In collection
+                If input.GetAttribute("name").Equals("get-bulletin") Then
+                    input.InvokeMember("click")
                 End If
             Next
 
@@ -516,10 +516,10 @@ Public Class CA
             ' click Bulletin get-metar-taf
             Form1.WhoCallsCAMet = "CAMetarBulletin"
             collection = Form1.CAMetForm.WebBrowser1.Document.GetElementsByTagName("Input")
-            Dim a As HtmlElement
-            For Each a In collection
-                If a.GetAttribute("name").Equals("get-metar-taf") Then
-                    a.InvokeMember("click")
+            Dim input As HtmlElement
+            For Each input In collection
+                If input.GetAttribute("name").Equals("get-metar-taf") Then
+                    input.InvokeMember("click")
                 End If
             Next
 
@@ -621,15 +621,15 @@ Public Class CA
         Me.Cursor = Cursors.WaitCursor
         Try
             ' create Bulletin file name
-            Dim P1, p2 As Integer
+            Dim P1, P2 As Integer
             Dim DocnameStr, MetStr, DocPath As String
 
             'get the metar taf information string  "Request Generated on" to "</table>"
             P1 = InStr(1, Form1.RawStringCAMet, "Request Generated", CompareMethod.Binary)
 
             ' The text ends 13 characters before "Horloge". The search is case-sensitive.
-            p2 = InStr(P1, Form1.RawStringCAMet, "Horloge", CompareMethod.Binary) - 13
-            MetStr = Mid(Form1.RawStringCAMet, P1, p2 - P1)
+            P2 = InStr(P1, Form1.RawStringCAMet, "Horloge", CompareMethod.Binary) - 13
+            MetStr = Mid(Form1.RawStringCAMet, P1, P2 - P1)
 
             MetStr = Replace(MetStr, Chr(10), vbCrLf)
 

@@ -513,12 +513,12 @@ Partial Public Class Form1
         'Get all the EFB documents that apply to this airportID... 
 
         ' Only ID_Name folders match, so a longer ID that starts with this one is not taken.
-        Dim Tmp As String = Dir(EFBPath & id & "_*", FileAttribute.Directory)
+        Dim CurrentFolder As String = Dir(EFBPath & id & "_*", FileAttribute.Directory)
 
-        If Tmp = "" Then
+        If CurrentFolder = "" Then
             AirportPath = EFBPath & id
         Else
-            AirportPath = EFBPath & Tmp & "\"
+            AirportPath = EFBPath & CurrentFolder & "\"
         End If
 
         'Can we still find the Airport's path in the EFB. Depending upon the format of the underlying source -FAA or ICAO airport nomenclature, the path may not have been found.
@@ -529,10 +529,10 @@ Partial Public Class Form1
             If DocList.Length > 0 Then
                 ' The sorted names are walked backwards, so documents open in descending name
                 ' order.
-                For azz As Integer = DocList.Length - 1 To 0 Step -1
-                    If My.Computer.FileSystem.FileExists(DocList(azz)) Then
+                For DocIndex As Integer = DocList.Length - 1 To 0 Step -1
+                    If My.Computer.FileSystem.FileExists(DocList(DocIndex)) Then
                         Try
-                            CommandStr = """" + DocList(azz) & """"
+                            CommandStr = """" + DocList(DocIndex) & """"
                             Process.Start(CommandStr)
                         Catch
                         End Try
@@ -625,7 +625,7 @@ Partial Public Class Form1
         Dim df As New Globalization.DateTimeFormatInfo
         df.ShortDatePattern = "M/d/yyyy"
         Dim Old As New DateTime
-        Dim New1 As DateTime
+        Dim NextDate As DateTime
         Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser( _
                 CycleFile)
             MyReader.TextFieldType = FileIO.FieldType.Delimited
@@ -655,12 +655,12 @@ Partial Public Class Form1
                     TmpArray = MyReader.ReadFields
                     ' The next section's header ends this one, whose last date is still in force.
                     If Strings.Left(TmpArray(0), 3) = "***" Then Return Old
-                    New1 = Date.Parse(TmpArray(0), df)
-                    If New1 > Date.Today Then
+                    NextDate = Date.Parse(TmpArray(0), df)
+                    If NextDate > Date.Today Then
                         Done = True
                         TmpDateTime = Old
                     End If
-                    Old = New1
+                    Old = NextDate
                 Loop
             Catch
                 'This sould not happen

@@ -107,12 +107,12 @@ Public Class NZ
             ' Will try to agree to the terms and conditions and get the document automatically.
 
             Dim elColInputs As HtmlElementCollection = Form1.Browsa.WebBrowser1.Document.GetElementsByTagName("input")
-            For Each strInputElem As HtmlElement In elColInputs
+            For Each InputElem As HtmlElement In elColInputs
 
                 ' Every input named btnAgree is clicked. A page not yet loaded throws and ends up
                 ' in the message below.
-                If strInputElem.GetAttribute("name").Equals("btnAgree") Then
-                    strInputElem.InvokeMember("click")
+                If InputElem.GetAttribute("name").Equals("btnAgree") Then
+                    InputElem.InvokeMember("click")
                 End If
             Next
 
