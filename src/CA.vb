@@ -399,7 +399,7 @@ Public Class CA
             ' The station must be entered and the options clicked before "get-bulletin" submits
             ' the form.
             For Each element In collection
-                attribute = element.GetAttribute("name").ToString
+                attribute = element.GetAttribute("name")
                 If attribute = "Stations" Then
                     element.SetAttribute("Value", Form1.AirportID)
                 End If
@@ -408,7 +408,7 @@ Public Class CA
             ' click request option
             collection = Form1.CANotamForm.WebBrowser1.Document.GetElementsByTagName("Input")
             For Each element In collection
-                sVal = element.GetAttribute("name").ToString
+                sVal = element.GetAttribute("name")
 
                 If sVal = "ni_File" Then
                     element.InvokeMember("click")
@@ -418,7 +418,7 @@ Public Class CA
             ' click Bulletin request option
             collection = Form1.CANotamForm.WebBrowser1.Document.GetElementsByTagName("Input")
             For Each el In collection
-                sVal = el.GetAttribute("name").ToString
+                sVal = el.GetAttribute("name")
 
                 If sVal = "ni_FIR" Then
                     el.InvokeMember("click")
@@ -493,7 +493,7 @@ Public Class CA
             collection = Form1.CAMetForm.WebBrowser1.Document.GetElementsByTagName("input")
 
             For Each element In collection
-                attribute = element.GetAttribute("name").ToString
+                attribute = element.GetAttribute("name")
                 If attribute = "Stations" Then
                     element.SetAttribute("Value", Form1.AirportID)
                 End If
@@ -505,7 +505,7 @@ Public Class CA
                 ' click none down-N/A option
                 collection = Form1.CAMetForm.WebBrowser1.Document.GetElementsByTagName("Input")
                 For Each el In collection
-                    sVal = el.GetAttribute("value").ToString
+                    sVal = el.GetAttribute("value")
 
                     If sVal = "dcd" Then
                         el.InvokeMember("click")

@@ -229,23 +229,23 @@ Partial Public Class Form1
         If CommandLineStart Then
             If Strings.Left(AirportFIR, 1) = "Y" Then
                 DLAust = New Form3
-                DLAust.Text = AirportID.ToString & " Documents"
+                DLAust.Text = AirportID & " Documents"
                 DLAust.ShowDialog()
 
             ElseIf Strings.Left(AirportFIR, 1) = "N" Then
                 DLNZ = New NZ
-                DLNZ.Text = AirportID.ToString & " Documents"
+                DLNZ.Text = AirportID & " Documents"
                 DLNZ.ShowDialog()
 
             ElseIf Strings.Left(AirportFIR, 1) = "C" Then
                 DLCA = New CA
-                DLCA.Text = AirportID.ToString & " Documents"
+                DLCA.Text = AirportID & " Documents"
                 DLCA.ShowDialog()
 
             ElseIf (Strings.Left(AirportFIR, 1) = "K") Or (Strings.Left(AirportFIR, 1) = "P") Or (AirportFIR = "MYNN") Or (AirportFIR = "TJZS") Or (AirportFIR = "????") Then
 
                 DLUS = New US
-                DLUS.Text = AirportID.ToString & " Documents"
+                DLUS.Text = AirportID & " Documents"
                 DLUS.ShowDialog()
             Else          'Read the Addresses from our Location Collection
                 If AirportURL <> "????" Then

@@ -1348,7 +1348,7 @@ Public Class Form3
             ' "Password", and the button on the value "Submit".
             inputs = Form1.Browsa.WebBrowser1.Document.GetElementsByTagName("Input")
             For Each item In inputs
-                attributeValue = item.GetAttribute("name").ToString
+                attributeValue = item.GetAttribute("name")
                 If attributeValue = "UserName" Then
                     item.SetAttribute("Value", Form1.NISUsername)
                 End If
@@ -1356,7 +1356,7 @@ Public Class Form3
 
             inputs = Form1.Browsa.WebBrowser1.Document.GetElementsByTagName("Input")
             For Each newPassword In inputs
-                attributeName = newPassword.GetAttribute("name").ToString
+                attributeName = newPassword.GetAttribute("name")
                 If attributeName = "Password" Then
                     newPassword.SetAttribute("Value", Form1.NISPassword)
                 End If
@@ -1401,7 +1401,7 @@ Public Class Form3
         Try
             inputs = Form1.Browsa2.WebBrowser1.Document.GetElementsByTagName("input")
             For Each item In inputs
-                attributeValue = item.GetAttribute("id").ToString
+                attributeValue = item.GetAttribute("id")
                 If attributeValue = "Locations_0_" Then
                     item.SetAttribute("Value", Form1.AirportID)
                 End If
@@ -1413,7 +1413,7 @@ Public Class Form3
                 ' "Notam".
                 inputs = Form1.Browsa2.WebBrowser1.Document.GetElementsByTagName("Input")
                 For Each chkbox In inputs
-                    attributeValue = chkbox.GetAttribute("name").ToString
+                    attributeValue = chkbox.GetAttribute("name")
                     If attributeValue = "NOTAM" Then
                         chkbox.InvokeMember("click")
                     End If
@@ -1424,7 +1424,7 @@ Public Class Form3
             If Not Form1.WXisChecked Then
                 inputs = Form1.Browsa2.WebBrowser1.Document.GetElementsByTagName("Input")
                 For Each wxbtn In inputs
-                    attributeValue = wxbtn.GetAttribute("name").ToString
+                    attributeValue = wxbtn.GetAttribute("name")
                     If attributeValue = "Met" Then
                         wxbtn.InvokeMember("click")
                     End If
@@ -1598,7 +1598,7 @@ Public Class Form3
             iCounter = 0 ' for area combobox
             Inputs = Form1.Browsa2.WebBrowser1.Document.GetElementsByTagName("input")
             For Each item In Inputs
-                attributeValue = item.GetAttribute("name").ToString
+                attributeValue = item.GetAttribute("name")
                 If attributeValue = "BriefingArea1" Then
                     ' The field gets "9", then the two-character area, then "0". Area "20" becomes
                     ' "9200".
@@ -1610,7 +1610,7 @@ Public Class Form3
             If Not Form1.NOTAMisChecked Then
                 Inputs = Form1.Browsa2.WebBrowser1.Document.GetElementsByTagName("Input")
                 For Each chkbox In Inputs
-                    attributeValue = chkbox.GetAttribute("name").ToString
+                    attributeValue = chkbox.GetAttribute("name")
                     If attributeValue = "Notam" Then
                         chkbox.InvokeMember("click")
                     End If
@@ -1621,7 +1621,7 @@ Public Class Form3
             If Not Form1.WXisChecked Then
                 Inputs = Form1.Browsa2.WebBrowser1.Document.GetElementsByTagName("Input")
                 For Each wxbtn In Inputs
-                    attributeValue = wxbtn.GetAttribute("name").ToString
+                    attributeValue = wxbtn.GetAttribute("name")
                     If attributeValue = "Met" Then
                         wxbtn.InvokeMember("click")
                     End If
