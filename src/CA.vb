@@ -336,11 +336,11 @@ Public Class CA
             For Each Web As Object In Form1.AirportWeb
                 ' Each entry is quoted and opened with Process.Start. The first failure stops the
                 ' remaining entries.
-                CommandStr = Chr(34) & Web & Chr(34)
+                CommandStr = ControlChars.Quote & Web & ControlChars.Quote
                 Process.Start(CommandStr)
             Next
         Catch ex As Exception
-            MsgBox("Unable to open " + Form1.AirportID + " Web page" + vbCr + "(" & CommandStr.Trim(Chr(34)) & ")", , "EFB Document Manager")
+            MsgBox("Unable to open " + Form1.AirportID + " Web page" + vbCr + "(" & CommandStr.Trim(ControlChars.Quote) & ")", , "EFB Document Manager")
             Exit Sub
 
         End Try
@@ -543,7 +543,7 @@ Public Class CA
             P1 = InStr(P1, Form1.RawStringCANotam, "&nbsp;&nbsp;", CompareMethod.Binary) + 15
             P2 = InStr(P1, Form1.RawStringCANotam, "<!-- #EndEditable -->", CompareMethod.Binary)
             NotamStr = Mid(Form1.RawStringCANotam, P1, P2 - P1)
-            NotamStr = Replace(NotamStr, Chr(10), vbCrLf)
+            NotamStr = Replace(NotamStr, vbLf, vbCrLf)
 
             Form1.SetupEFBAirportPath()
 
@@ -631,7 +631,7 @@ Public Class CA
             P2 = InStr(P1, Form1.RawStringCAMet, "Horloge", CompareMethod.Binary) - 13
             MetStr = Mid(Form1.RawStringCAMet, P1, P2 - P1)
 
-            MetStr = Replace(MetStr, Chr(10), vbCrLf)
+            MetStr = Replace(MetStr, vbLf, vbCrLf)
 
             ' The name joins fixed character positions of the extracted text in this order: 4 from
             ' 60, then 2 from 54, then 2 from 57. A change in the page layout changes the file
@@ -684,7 +684,7 @@ Public Class CA
             P1 = InStr(P1, Form1.RawStringCANotam, "<br><br>", CompareMethod.Binary) + 4
             P2 = InStr(P1, Form1.RawStringCANotam, "<!-- #EndEditable -->", CompareMethod.Binary) - 209
             NotamStr = Mid(Form1.RawStringCANotam, P1, P2 - P1)
-            NotamStr = Replace(NotamStr, Chr(10), vbCrLf)
+            NotamStr = Replace(NotamStr, vbLf, vbCrLf)
 
             Form1.SetupEFBAirportPath()
 

@@ -598,7 +598,7 @@ Partial Public Class Form1
         'Replaces illegal filesystem characters and strips any additional info after a comma
         'from the airport name.
 
-        Const sInvalidChars As String = ":\/?*<>|" & Chr(34)
+        Const sInvalidChars As String = ":\/?*<>|" & ControlChars.Quote
         Dim sReturnString As String = sFileName
         Dim i As Integer
 

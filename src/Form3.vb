@@ -1200,7 +1200,7 @@ Public Class Form3
             Next WebPage
         Catch ex As Exception
             MsgBox("Unable to open " & Form1.AirportID & " Web page" & vbCr & _
-            "(" & CommandStr.Trim(Chr(34)) & ")", MsgBoxStyle.OkOnly, "EFB Document Manager")
+            "(" & CommandStr.Trim(ControlChars.Quote) & ")", MsgBoxStyle.OkOnly, "EFB Document Manager")
         End Try
     End Sub
     ' @@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@@

@@ -175,8 +175,8 @@ Public Class NZ
             End Try
             DocCount = DocCount + 1
             ListIndex = ListIndex + 1
-            ' Chr(13) splits the button text across two lines.
-            Button1.Text = "Downloading to EFB" & Chr(13) & DocCount.ToString & " of " & NZAIPTotal.ToString & " - " & Form1.AirportID
+            ' vbCr splits the button text across two lines.
+            Button1.Text = "Downloading to EFB" & vbCr & DocCount.ToString & " of " & NZAIPTotal.ToString & " - " & Form1.AirportID
             Button1.Refresh()
         Loop
         wclient.Dispose()
@@ -327,9 +327,9 @@ Public Class NZ
                 ' newline. Each row is ID, TAB, name, TAB, type, the three tab-separated fields
                 ' LoadNZAIPIndex reads back.
                 If ListIndex > 1 Then
-                    My.Computer.FileSystem.WriteAllText(NZAIPIndex, Chr(13) & Chr(10), True)
+                    My.Computer.FileSystem.WriteAllText(NZAIPIndex, vbCrLf, True)
                 End If
-                My.Computer.FileSystem.WriteAllText(NZAIPIndex, Form1.AIPID & Chr(9) & Form1.AIPAirportName & Chr(9) & AIPChartType, True)
+                My.Computer.FileSystem.WriteAllText(NZAIPIndex, Form1.AIPID & vbTab & Form1.AIPAirportName & vbTab & AIPChartType, True)
             End While
             ' The row count is kept for the progress text in GetAllNZChart.
             NZAIPTotal = ListIndex
@@ -355,7 +355,7 @@ Public Class NZ
 
         Using MyReader As New TextFieldParser(NZAIPIndex)
             MyReader.TextFieldType = FieldType.Delimited
-            MyReader.SetDelimiters(Chr(9))
+            MyReader.SetDelimiters(vbTab)
             Dim currentRow As String()
 
             ' Loop through each field in the file. 
@@ -435,11 +435,11 @@ Public Class NZ
             Dim DefaultWeb As Object
             For Each DefaultWeb In Form1.AirportWeb
                 ' Each URL is wrapped in double quotes before it is passed to Process.Start.
-                CommandStr = Chr(34) & DefaultWeb & Chr(34)
+                CommandStr = ControlChars.Quote & DefaultWeb & ControlChars.Quote
                 System.Diagnostics.Process.Start(CommandStr)
             Next
         Catch ex As Exception
-            MsgBox("Unable to open " & Form1.AirportID & " Web page" & Chr(13) & "(" & CommandStr.Trim(Chr(34)) & ")", _
+            MsgBox("Unable to open " & Form1.AirportID & " Web page" & vbCr & "(" & CommandStr.Trim(ControlChars.Quote) & ")", _
             MsgBoxStyle.OkOnly, "EFB Document Manager")
         End Try
     End Sub

@@ -419,7 +419,7 @@ Public Class US
             Next
         Catch ex As Exception
             MsgBox("Unable to open " & Form1.AirportID & " Web page" & vbCr & _
-                   "(" & CommandStr.Trim(Chr(34)) & ")", , _
+                   "(" & CommandStr.Trim(ControlChars.Quote) & ")", , _
                     "EFB Document Manager")
         End Try
     End Sub
