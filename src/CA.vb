@@ -14,9 +14,7 @@ Public Class CA
     Public UserAirportNum As String     'Numeric part of the Airport ID used in the COPA "place to fly" URL (i.e.the 695 part of CPH2-695
     Public UserAirportProv As String    ' 'CPH2' part of the Airport ID used in the COPA "place to fly" URL
 
-    Dim count As Integer
     Dim ListIndex As Integer
-    Dim Tmp As Integer
     Dim COPAIndexFileCurrent As Boolean 'TRUE, if file has last modified date < 24 hrs 
     Dim CAIDFound As Boolean            'TRUE when Searched or command line Airport ID found in COPAIndex
     Dim CAIndexInMemory As Boolean      'TRUE, if airport index is currently loaded in memory
@@ -536,7 +534,7 @@ Public Class CA
 
         Try
             Dim P1, P2 As Integer
-            Dim NotamStr, DocnameStr, DocPath, SaveStr As String
+            Dim NotamStr, DocnameStr, DocPath As String
             ' The +1 starts the second search one character into the first "&nbsp;&nbsp;", so it
             ' finds the next occurrence rather than the same one.
             P1 = InStr(1, Form1.RawStringCANotam, "&nbsp;&nbsp;", CompareMethod.Binary) + 1
@@ -556,13 +554,11 @@ Public Class CA
             ' The file name carries the UTC day as 8 digits. The heading written below carries 12
             ' digits, down to the minute.
             Dim MyDate As Date = Date.UtcNow    ' needs to be a Zulu date/time
-            SaveStr = "yyyyMMdd"
-            DocnameStr = MyDate.ToString(SaveStr)
+            DocnameStr = MyDate.ToString("yyyyMMdd")
             Form1.EFBDocname = Form1.AirportID + "_NOTAM Bulletin " + DocnameStr + ".txt"
 
             ' Write heading in file 
-            SaveStr = "yyyyMMddHHmm"
-            DocnameStr = MyDate.ToString(SaveStr)
+            DocnameStr = MyDate.ToString("yyyyMMddHHmm")
             My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, DocnameStr, True)
             My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, vbCrLf, True)
 
@@ -677,7 +673,7 @@ Public Class CA
 
         Try
             Dim P1, P2 As Integer
-            Dim NotamStr, DocnameStr, DocPath, SaveStr As String
+            Dim NotamStr, DocnameStr, DocPath As String
             P1 = InStr(1, Form1.RawStringCANotam, "&nbsp;&nbsp;", CompareMethod.Binary) + 1
             ' "<br><br>" is 8 characters. Adding 4 skips only the first "<br>", so the second one
             ' starts the saved text.
@@ -693,11 +689,9 @@ Public Class CA
                 My.Computer.FileSystem.DeleteFile(DocPath)
             End If
             Dim MyDate As Date = Date.UtcNow    ' needs to be a Zulu date/time
-            SaveStr = "yyyyMMdd"
-            DocnameStr = MyDate.ToString(SaveStr)
+            DocnameStr = MyDate.ToString("yyyyMMdd")
             Form1.EFBDocname = Form1.AirportID + "_NOTAM Bulletin " + DocnameStr + ".htm"
-            SaveStr = ("yyyyMMddHHmm")
-            DocnameStr = MyDate.ToString(SaveStr)
+            DocnameStr = MyDate.ToString("yyyyMMddHHmm")
             ' The heading is written before the body because both writes append. The "Z" marks the
             ' time as UTC.
             My.Computer.FileSystem.WriteAllText(Form1.AirportPath + Form1.EFBDocname, "<p>Briefing issued: " + DocnameStr + "Z</p>", True)

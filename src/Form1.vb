@@ -12,8 +12,6 @@ Partial Public Class Form1
     Public HTMFilename, IndexPath, LocationURL, LogonURL, NISPassword, NISUsername As String
     Public PFMSAirportName, PFMSFoldername, PFMSOldServerPath, PFMSServerPath As String
     Public RawString, RawStringCANotam, RawStringCAMet, RawString3 As String
-    Public Tmp As String
-    Public TmpArray() As String
     Public TmpCycleIndex, TmpCycleIndexName As String
     Public UserMyDocsPath, WhoCallsCANotam, WhoCallsCAMet, WhoCallsBrowsa, WhoCallsBrowsa2, WhoCallsBrowsa3, WhoCallsForm4, WhoCallsForm6, WxAreaID As String
     Public CycleIndexAvailable, EOFreached, WXisChecked, NOTAMisChecked, Page1OnlyisChecked, StandardLangisChecked, RemoveArptFolder, SaveDoc, WxIDFound As Boolean

@@ -17,7 +17,7 @@ Public Class Form3
     Public AreaIndexFileCurrent, AreaIndexInMemory, DAPIDFound, DAPIndexFileCurrent, DAPIndexInMemory, _
     ERSAIDFound, ERSACycleInMemory, ERSAIndexFileCurrent, ERSAIndexInMemory, ERSAIndexLegit, _
     LastPage As Boolean
-    Public AirportPointer, count, DocCount, ListIndex, NextAirportPointer, NextChartPointer, Tmp, _
+    Public AirportPointer, DocCount, ListIndex, NextAirportPointer, NextChartPointer, _
     UnusedIndex, WxIndex, DAPTotal, ERSATotal As Integer
     Public ERSADate, NextCycleDate As Date
     Public WXAreas() As String = _

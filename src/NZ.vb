@@ -6,8 +6,8 @@ Public Class NZ
     Dim NZAIPIndex, CommandStr As String
     Dim NZAIPIDFound, NZAIPIndexFileCurrent, NZAIPIndexInMemory As Boolean
     Dim PrevFilename, AIPPath, AIPChartname, AIPChartType As String
-    Dim Tmp, ListIndex, EndName, StartName, validateCount, AirportPointer, NextAirportPointer As Integer
-    Dim NextChartPointer, StartID, NZAIPTotal, count, DocCount As Integer
+    Dim ListIndex, EndName, StartName, validateCount, AirportPointer, NextAirportPointer As Integer
+    Dim NextChartPointer, StartID, NZAIPTotal, DocCount As Integer
     Dim MyProcess1 As New Process()
     Dim MyProcess2 As New Process()
     Dim SelUserAirportID As Form4

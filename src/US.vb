@@ -7,10 +7,8 @@ Public Class US
     Public USDateStr As String 'US airport index string tag
     Public USIndex As String 'Filename for US PFMS Index
     Public ExistingIndexDate As String 'Date of index on local disk
-    Private count As Integer 'For various uses
     Private CycleIndex As Integer 'index to cycle being created
     Private ListIndex As Integer  'Pointer into an Index array.
-    Private Tmp As Integer ' Temporary variable for troubleshooting.
     Private FAAIndexInMemory As Boolean ' Self explanatory
     Private USIndexFileCurrent As Boolean ' Index file version correct
     Private USIDFound As Boolean ' Set true if ID found in Index
