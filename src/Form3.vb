@@ -286,9 +286,9 @@ Public Class Form3
         ' file.
         If My.Computer.FileSystem.DirectoryExists(Form1.AirportPath) Then
             If Directory.GetFiles(Form1.AirportPath).Length > 0 Then
-                Form1.Button3.Enabled = True    ' ... Save Documents
-                Form1.Button4.Enabled = True    ' ... Remove Documents
-                Form1.Button5.Enabled = True    ' ... Open Document
+                Form1.Button3.Enabled = True    ' ... Remove Documents
+                Form1.Button4.Enabled = True    ' ... View Document
+                Form1.Button5.Enabled = True    ' ... View FlightPlan Documents
                 Form1.RemoveAll.Enabled = True  ' ... Remove All Docs
             End If
         End If
@@ -784,9 +784,9 @@ Public Class Form3
 
         If My.Computer.FileSystem.DirectoryExists(Form1.AirportPath) Then
             If Directory.GetFiles(Form1.AirportPath).Length > 0 Then
-                Form1.Button3.Enabled = True    ' ... Save Documents
-                Form1.Button4.Enabled = True    ' ... Remove Documents
-                Form1.Button5.Enabled = True    ' ... Open Document
+                Form1.Button3.Enabled = True    ' ... Remove Documents
+                Form1.Button4.Enabled = True    ' ... View Document
+                Form1.Button5.Enabled = True    ' ... View FlightPlan Documents
                 Form1.RemoveAll.Enabled = True  ' ... Remove All Docs
             End If
         End If
@@ -1289,8 +1289,8 @@ Public Class Form3
 
         If My.Computer.FileSystem.DirectoryExists(Form1.AirportPath) Then
             If Directory.GetFiles(Form1.AirportPath).Length > 0 Then
-                Form1.Button3.Enabled = True    ' ... Save Documents
-                Form1.Button4.Enabled = True    ' ... Remove Documents
+                Form1.Button3.Enabled = True    ' ... Remove Documents
+                Form1.Button4.Enabled = True    ' ... View Document
             End If
         End If
         Me.Cursor = Cursors.Default
@@ -1506,8 +1506,8 @@ Public Class Form3
         ' Unblock the buttons for save etc
         If My.Computer.FileSystem.DirectoryExists(Form1.AirportPath) Then
             If Directory.GetFiles(Form1.AirportPath).Length > 0 Then
-                Form1.Button3.Enabled = True    ' ... Save Documents
-                Form1.Button4.Enabled = True    ' ... Remove Documents
+                Form1.Button3.Enabled = True    ' ... Remove Documents
+                Form1.Button4.Enabled = True    ' ... View Document
             End If
         End If
 

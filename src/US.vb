@@ -201,8 +201,8 @@ Public Class US
         If My.Computer.FileSystem.DirectoryExists(Form1.AirportPath) Then
             If Not (System.IO.Directory.GetFiles(Form1.AirportPath).Length < 1) Then
                 'Enable buttons, at least one file added
-                Form1.Button3.Enabled = True 'View airport documents
-                Form1.Button4.Enabled = True 'Remove selected file(s)
+                Form1.Button3.Enabled = True 'Remove selected file(s)
+                Form1.Button4.Enabled = True 'View airport documents
             End If
         End If
         Cursor = Cursors.Default
@@ -279,9 +279,9 @@ Public Class US
         If My.Computer.FileSystem.DirectoryExists(Form1.AirportPath) Then
             If Not (System.IO.Directory.GetFiles(Form1.AirportPath).Length < 1) Then
                 'Enable buttons, at least one file added
-                Form1.Button3.Enabled = True 'View airport documents
-                Form1.Button4.Enabled = True 'Remove selected file(s)
-                Form1.Button5.Enabled = True 'Remove all files for this airport
+                Form1.Button3.Enabled = True 'Remove selected file(s)
+                Form1.Button4.Enabled = True 'View airport documents
+                Form1.Button5.Enabled = True 'View the documents of a flight plan
                 Form1.RemoveAll.Enabled = True
             End If
         End If
