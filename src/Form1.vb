@@ -182,7 +182,7 @@ Partial Public Class Form1
             End If
         End If
     End Sub
-    Public Sub Button1_Click(ByVal sender As System.Object, ByVal er As System.EventArgs) Handles Button1.Click
+    Public Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         'Note this is a Vb.NET application...
 

@@ -121,7 +121,7 @@ Public Class Form4
                 ' 7, EndID = 10, the code is "ABCD" and the name is "Name".
                 Form1.StartID = InStr(ListBox1.SelectedItem.ToString.Length - 5, ListBox1.SelectedItem.ToString, "(") + 1
                 Form1.EndID = ListBox1.SelectedItem.ToString.Length - 1
-                Form1.AirportID = Mid(ListBox1.SelectedItem.ToString, Form1.StartID, Form1.EndID - (Form1.StartID) + 1)
+                Form1.AirportID = Mid(ListBox1.SelectedItem.ToString, Form1.StartID, Form1.EndID - Form1.StartID + 1)
                 Form1.AIPAirportName = Trim(Microsoft.VisualBasic.Left(ListBox1.SelectedItem.ToString, Form1.StartID - 2))
             End If
 
