@@ -649,7 +649,7 @@ Partial Public Class Form1
                 ' This returns the last date in the section that is not after today, so the
                 ' section must list dates in ascending order. For example, with dates A, B and C
                 ' and today between B and C, the result is B; with today after C, it is C.
-                Do Until (MyReader.EndOfData = True) Or (Done = True) Or (Strings.Left(TmpArray(0), 3) = "***")
+                Do Until (MyReader.EndOfData = True) Or (Done = True)
                     TmpArray = MyReader.ReadFields
                     ' The next section's header ends this one, whose last date is still in force.
                     If Strings.Left(TmpArray(0), 3) = "***" Then Return Old
