@@ -1667,7 +1667,8 @@ Public Class Form3
             ' The last line contained in the notams section contains the filing date and time.
             ' Use this to create the EFB doc name - yyyymmdd only. Time not unique.
             yyyymmddStr = Mid(DocStr2, 16, 2) & Mid(DocStr2, 13, 2) & Mid(DocStr2, 10, 2)
-            Form1.SetupEFBAirportPath()
+            ' An area briefing with no airport has no airport folder to set up.
+            If Form1.AirportID <> "" Then Form1.SetupEFBAirportPath()
             ' This runs on every save. CreateDirectory does nothing if the folder already exists.
             My.Computer.FileSystem.CreateDirectory(Form1.EFBPath & "_Area Briefings\")
 
@@ -1711,7 +1712,7 @@ Public Class Form3
                 PrevFilename = Form1.AirportPath & Dir(Form1.AirportPath & "Area" & Form1.WxAreaID & " Briefing*.txt", _
                     Microsoft.VisualBasic.FileAttribute.Normal)
 
-                If My.Computer.FileSystem.FileExists(PrevFilename) = True Then
+                If Form1.AirportID <> "" And My.Computer.FileSystem.FileExists(PrevFilename) = True Then
                     My.Computer.FileSystem.DeleteFile(PrevFilename)
                 End If
             End If
@@ -1727,11 +1728,11 @@ Public Class Form3
 
             ElseIf Form1.WhoCallsBrowsa2 = "NAIPSAreaBriefingResults" And Not InStr(1, Form1.RawString, "Area Briefing Results") = 0 Then
                 Form1.EFBDocname = "Area" & Form1.WxAreaID & " Briefing " & yyyymmddStr & ".txt"
-                ' Area briefings go to both the shared "_Area Briefings" folder and the airport
-                ' folder, matching the two deletions above. WriteAllText appends, so a same-named
-                ' file that survived the deletions grows instead of being replaced.
+                ' Area briefings go to both the shared "_Area Briefings" folder and, when there is an
+                ' airport, its folder, matching the two deletions above. WriteAllText appends, so a
+                ' same-named file that survived the deletions grows instead of being replaced.
                 My.Computer.FileSystem.WriteAllText(Form1.EFBPath & "_Area Briefings\" & Form1.EFBDocname, DocStr2, True, System.Text.Encoding.ASCII)
-                My.Computer.FileSystem.WriteAllText(Form1.AirportPath & Form1.EFBDocname, DocStr2, True, System.Text.Encoding.ASCII)
+                If Form1.AirportID <> "" Then My.Computer.FileSystem.WriteAllText(Form1.AirportPath & Form1.EFBDocname, DocStr2, True, System.Text.Encoding.ASCII)
             End If
 
         Catch ex As Exception

@@ -47,6 +47,19 @@ Public Class BrowserTests
         Assert.Contains("AREA 20 BRIEFING" & vbCrLf & "MET" & vbCrLf & "METAR YSSY", text)
         Assert.Contains("METAR YSBK", text)
         Assert.DoesNotContain("NOTAM", text)
+        ' With no airport, picked after a location briefing: the shared file alone, holding it once.
+        Host.Install()
+        Dialogs.Run(Sub() Host.Start().Button1.PerformClick(),
+                    Dialogs.Window(Of Form2)(Sub(r) r.Button1.PerformClick()),
+                    Dialogs.Window(Of Form3)(Sub(au)
+                                                 au.Button6.PerformClick()
+                                                 Saved("YSSY_SYDNEY", "YSSY_Location Briefing " & Date.UtcNow.ToString("yyMMdd") & ".txt")
+                                                 au.Button7.PerformClick()
+                                                 text = Saved("_Area Briefings", "Area30 Briefing " & Date.UtcNow.ToString("yyMMdd") & ".txt")
+                                             End Sub), "(YSSY)", "30")
+        Assert.Equal(1, Split(text, "AREA 30 BRIEFING").Length - 1)
+        Assert.False(Directory.Exists(Host.Efb("_")))
+        Assert.Single(Directory.GetFiles(Host.Efb("YSSY_SYDNEY")))
     End Sub
 
     <Fact>
